@@ -12,7 +12,7 @@ Public Class Form1
     Private _remoteFileSize As Long
 
     Public Sub Uninstallchrome()
-        Shell("C:\Program Files\Google\Chrome\Application\" & lbl_version.Text.Trim & "\Installer\setup.exe --uninstall --channel=stable --system-level --verbose-logging --force-uninstall")
+        Shell(Environ("ProgramFiles") & "\Google\Chrome\Application\" & lbl_version.Text.Trim & "\Installer\setup.exe --uninstall --channel=stable --system-level --verbose-logging --force-uninstall")
     End Sub
     Private Sub btn_start_chrome_Click(sender As Object, e As EventArgs) Handles btn_start_chrome.Click
 
@@ -33,6 +33,7 @@ Public Class Form1
         Else
             DlLink = "https://dl.google.com/edgedl/chrome/install/GoogleChromeStandaloneEnterprise64.msi"
         End If
+        If Environ("DlHost") <> "" Then DlLink = DlLink.Replace("https://dl.google.com", Environ("DlHost"))
 
         If System.IO.File.Exists(LocLink) Then
             lbl_installed.Text = "Installed"
