@@ -15,7 +15,7 @@ Public Class Form1
         Shell(Environ("ProgramFiles") & "\Google\Chrome\Application\" & lbl_version.Text.Trim & "\Installer\setup.exe --uninstall --channel=stable --system-level --verbose-logging --force-uninstall")
     End Sub
     Private Sub btn_start_chrome_Click(sender As Object, e As EventArgs) Handles btn_start_chrome.Click
-
+        Shell(Environ("ProgramFiles") & "\Google\Chrome\Application\chrome.exe https://www.signup-portal.example/signup/?utm_source=windows-app --kiosk")
     End Sub
 
     Public Function isit64() As Integer
@@ -90,6 +90,7 @@ Public Class Form1
         If fileSize.HasValue Then
             _remoteFileSize = fileSize.Value
             _wc = New WebClient
+            btn_CancelDownload.Enabled = True
 
             'Start Download  
             _wc.DownloadFileAsync(New Uri(DlLink), dlFile.FullName)
@@ -110,10 +111,10 @@ Public Class Form1
         Select Case e.Cancelled
 
             Case True
-                'Download cancelled  
+                lbl_DownloadStatus.Text = "Download cancelled"
             Case False
                 If e.Error IsNot Nothing Then
-                    'Something went wrong  
+                    lbl_DownloadStatus.Text = "Something went wrong"
                 Else
                     'Success  
                     Call DeLay(3)
@@ -122,6 +123,12 @@ Public Class Form1
                 End If
         End Select
 
+    End Sub
+    Private Sub _wc_DownloadProgressChanged(sender As Object, e As DownloadProgressChangedEventArgs) Handles _wc.DownloadProgressChanged
+        Dim progress As New Utilities.Progress(e.BytesReceived, _remoteFileSize)
+        ProgressBar1.Visible = True
+        ProgressBar1.Value = progress.Progress_ForProgressBar
+        lbl_DownloadStatus.Text = Utilities.GetFileSizeString(e.BytesReceived) & " of " & Utilities.GetFileSizeString(_remoteFileSize) & " (" & progress.Progress_String & ")"
     End Sub
     Private Sub btn_unins_Click(sender As Object, e As EventArgs) Handles btn_unins.Click
 
