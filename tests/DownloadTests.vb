@@ -12,7 +12,7 @@ Public Class DownloadTests
     Private _server As Server
     Private _form As Form
 
-    Private Function Show(failing As Boolean, done As Func(Of Boolean)) As Form
+    Private Sub Show(failing As Boolean, done As Func(Of Boolean))
         _server = New Server(
             Sub(context)
                 context.Response.ContentLength64 = 40960
@@ -33,8 +33,7 @@ Public Class DownloadTests
         _form = New CS.Form1
         _form.Show()
         Pump(done)
-        Return _form
-    End Function
+    End Sub
 
     Private Shared Sub Pump(done As Func(Of Boolean))
         Dim deadline = Now.AddSeconds(30)
