@@ -15,7 +15,6 @@ Public Class JobTests
         Dim start As New ProcessStartInfo("bash", """" & IO.Path.Combine(root, "stubs/run") & """ " & version) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         start.EnvironmentVariables("MACHINE") = _machine
-        start.EnvironmentVariables.Remove("DISPLAY") ' an X server of its own, as a shared one now and then refuses a new client
         Using proc = Process.Start(start)
             Dim errors = proc.StandardError.ReadToEndAsync()
             Dim output = proc.StandardOutput.ReadToEnd()
