@@ -12,7 +12,7 @@ Public Class Form1
     Private _remoteFileSize As Long
 
     Public Sub Uninstallchrome()
-        Shell(Environ("ProgramFiles") & "\Google\Chrome\Application\" & lbl_version.Text.Trim & "\Installer\setup.exe --uninstall --channel=stable --system-level --verbose-logging --force-uninstall")
+        Shell(Environ("ProgramFiles") & "\Google\Chrome\Application\" & lbl_version.Text.Trim & "\Installer\setup.exe --uninstall --channel=stable --system-level --verbose-logging --force-uninstall", AppWinStyle.MinimizedFocus, True)
     End Sub
     Private Sub btn_start_chrome_Click(sender As Object, e As EventArgs) Handles btn_start_chrome.Click
         Shell(Environ("ProgramFiles") & "\Google\Chrome\Application\chrome.exe https://www.signup-portal.example/signup/?utm_source=windows-app --kiosk")
@@ -94,6 +94,10 @@ Public Class Form1
 
             'Start Download  
             _wc.DownloadFileAsync(New Uri(DlLink), dlFile.FullName)
+        Else
+            lbl_DownloadStatus.Text = "Something went wrong"
+            btn_StartDownload.Visible = True
+            btn_StartDownload.Enabled = True
         End If
     End Sub
     Private Sub btn_CancelDownload_Click(sender As Object, e As EventArgs) Handles btn_CancelDownload.Click
@@ -115,6 +119,8 @@ Public Class Form1
             Case False
                 If e.Error IsNot Nothing Then
                     lbl_DownloadStatus.Text = "Something went wrong"
+                    btn_StartDownload.Visible = True
+                    btn_StartDownload.Enabled = True
                 Else
                     'Success  
                     Call DeLay(3)
@@ -137,8 +143,8 @@ Public Class Form1
     End Sub
     Public Sub InstallChrome()
         lbl_DownloadStatus.Text = "Installing ...... "
-        Shell("MsiExec.exe /i """ & Environ("userprofile") + "\chromesetup.msi"" /qn")
-        Do Until System.IO.File.Exists(LocLink)
+        Dim msiexec = Process.Start("MsiExec.exe", "/i """ & Environ("userprofile") + "\chromesetup.msi"" /qn")
+        Do Until System.IO.File.Exists(LocLink) OrElse msiexec.HasExited
             Application.DoEvents()
         Loop
 

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ' Form1 made in process, with Chrome missing and a server on 127.0.0.1 that sends half of a 40 kB package,
-' or fails the download: Mono's WebClient takes a connection closed early for a complete download.
+' or fails the HEAD or the GET: Mono's WebClient takes a connection closed early for a complete download.
 Public Class DownloadTests
     Implements IDisposable
     Private ReadOnly _machine As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
@@ -12,12 +12,12 @@ Public Class DownloadTests
     Private _server As Server
     Private _form As Form
 
-    Private Sub Show(failing As Boolean, done As Func(Of Boolean))
+    Private Sub Show(failing As String, done As Func(Of Boolean))
         _server = New Server(
             Sub(context)
                 context.Response.ContentLength64 = 40960
-                If context.Request.HttpMethod = "GET" AndAlso failing Then context.Response.StatusCode = 500
-                If context.Request.HttpMethod = "HEAD" OrElse failing Then
+                If context.Request.HttpMethod = failing Then context.Response.StatusCode = 500
+                If context.Request.HttpMethod = "HEAD" OrElse failing <> "" Then
                     context.Response.Close()
                     Return
                 End If
@@ -46,7 +46,7 @@ Public Class DownloadTests
     <Fact>
     Public Sub TheDownloadShowsItsProgressAndClosingTheFormCancelsIt()
         Dim status As Control = Nothing, bar As ProgressBar = Nothing
-        Show(False, Function()
+        Show("", Function()
                         bar = _form.Controls("ProgressBar1")
                         status = _form.Controls("lbl_DownloadStatus")
                         Return bar.Value = 50
@@ -59,14 +59,17 @@ Public Class DownloadTests
         Assert.Empty(IO.Directory.GetFileSystemEntries(IO.Path.Combine(_machine, "ProgramFiles")))
     End Sub
 
-    <Fact>
-    Public Sub AFailedDownloadSaysSomethingWentWrong()
+    <Theory>
+    <InlineData("HEAD")>
+    <InlineData("GET")>
+    Public Sub AFailedDownloadSaysSomethingWentWrongAndCanBeStartedAgain(failing As String)
         Dim status As Control = Nothing
-        Show(True, Function()
+        Show(failing, Function()
                        status = _form.Controls("lbl_DownloadStatus")
                        Return status.Text = "Something went wrong"
                    End Function)
         Assert.Equal("Something went wrong", status.Text)
+        Assert.True(_form.Controls("btn_StartDownload").Visible AndAlso _form.Controls("btn_StartDownload").Enabled)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -12,16 +12,23 @@ Public Class JobTests
         Do Until IO.File.Exists(IO.Path.Combine(root, "stubs/run"))
             root = IO.Path.GetDirectoryName(root)
         Loop
-        Dim start As New ProcessStartInfo("bash", """" & IO.Path.Combine(root, "stubs/run") & """ " & version) With {
+        Dim start As New ProcessStartInfo("timeout", "180 bash """ & IO.Path.Combine(root, "stubs/run") & """ " & version) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         start.EnvironmentVariables("MACHINE") = _machine
         Using proc = Process.Start(start)
             Dim errors = proc.StandardError.ReadToEndAsync()
             Dim output = proc.StandardOutput.ReadToEnd()
             proc.WaitForExit()
+            Assert.NotEqual(124, proc.ExitCode) ' the program ended
             Return output & errors.Result
         End Using
     End Function
+
+    Private Sub CompleteTheMsi()
+        Using msi As New IO.FileStream(IO.Path.Combine(_machine, "userprofile/chromesetup.msi"), IO.FileMode.OpenOrCreate)
+            msi.SetLength(96141312)
+        End Using
+    End Sub
 
     <Fact>
     Public Sub ANewEnoughChromeIsStartedInKioskModeWithNoDownload()
@@ -61,13 +68,29 @@ Public Class JobTests
     Public Sub ACompleteMsiInTheProfileIsInstalledWithNoDownload()
         Run()
         IO.Directory.Delete(IO.Path.Combine(_machine, "ProgramFiles/Google"), True)
-        Using msi As New IO.FileStream(IO.Path.Combine(_machine, "userprofile/chromesetup.msi"), IO.FileMode.Open)
-            msi.SetLength(96141312)
-        End Using
+        CompleteTheMsi()
         Dim output = Run()
         Assert.DoesNotContain("GET", output)
         Assert.Contains(Kiosk, output)
         Assert.True(IO.File.Exists(_chrome))
+    End Sub
+
+    <Fact>
+    Public Sub AnOldChromeIsUninstalledBeforeACompleteMsiIsInstalled()
+        Run("85.0.4183.121")
+        CompleteTheMsi()
+        Dim output = Run()
+        Assert.Contains("setup.exe --uninstall", output)
+        Assert.Contains(Kiosk, output)
+        Assert.True(IO.File.Exists(IO.Path.Combine(_machine, "ProgramFiles/Google/Chrome/Application/85.0.4183.121/Installer/setup.exe")))
+    End Sub
+
+    <Fact>
+    Public Sub AnMsiThatInstallsNoChromeEndsTheProgram()
+        IO.Directory.CreateDirectory(IO.Path.Combine(_machine, "userprofile"))
+        CompleteTheMsi() ' of the right size, but no package
+        Assert.DoesNotContain(Kiosk, Run())
+        Assert.False(IO.File.Exists(_chrome))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
