@@ -1,7 +1,7 @@
 Imports Xunit
 
-' Each job as stubs/run starts it, in a stand-in machine folder of the test's own.
-Public Class JobTests
+' The program as the start command, stubs/run, starts it, in a stand-in machine folder of the test's own.
+Public Class StartTests
     Implements IDisposable
     Private Const Kiosk As String = "chrome.exe https://www.signup-portal.example/signup/?utm_source=windows-app --kiosk"
     Private ReadOnly _machine As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
